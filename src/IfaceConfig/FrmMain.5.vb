@@ -1,0 +1,92 @@
+Imports System.IO.Ports        'For Serial Port Communications
+Imports Launcher
+
+Namespace IfaceConfig
+Partial Public Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+    Delegate Sub SetTextCallback(ByVal [text] As String)
+
+    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles LoadToolButton.Click
+        IsLogging = EmbeddedBlobReader.ReadInt32(1832) <> 0
+        AppendLog(StringTable.GetString(3018), "")
+    End Sub
+
+    Private Sub HandleResetClick(sender As Object, e As EventArgs) Handles ResetToolButton.Click
+        AppendLog(StringTable.GetString(3141), "")
+    End Sub
+
+    Private Sub HandleSetSerialClick(sender As Object, e As EventArgs) Handles SetSerialToolButton.Click
+        AppendLog(StringTable.GetString(3100), StringTable.GetString(3146))
+    End Sub
+
+    Private Sub HandleSetOpModeClick(sender As Object, e As EventArgs) Handles SetOpModeToolButton.Click
+        AppendLog(StringTable.GetString(3100), StringTable.GetString(3155))
+    End Sub
+
+    ''' <summary>
+    ''' Branches are checked in order: until IsTimestamped is set a tick only logs. Once it is set,
+    ''' ticks write to the port until IsAutoSaved is set. After that the timer's Enabled state comes
+    ''' from a stored value.
+    ''' </summary>
+    Private Sub HandlePollRequest(sender As Object, e As EventArgs) Handles PollTimer.Tick
+        If Not IsTimestamped Then
+            AppendLog(StringTable.GetString(2830), "")
+        ElseIf Not IsAutoSaved Then
+            WriteAsync(_serialPort, StringTable.GetString(3164))
+        Else
+            PollTimer.Enabled = EmbeddedBlobReader.ReadInt32(1836) <> 0
+        End If
+    End Sub
+
+    Private Sub HandleExitConfirm(sender As Object, e As EventArgs) Handles ExitToolButton.Click
+        ' The button set is a stored integer cast to MessageBoxButtons, and the result is compared
+        ' against another stored integer. Only that result writes the log line.
+        Dim result As DialogResult = MessageBox.Show(StringTable.GetString(3193), StringTable.GetString(3314), CType(EmbeddedBlobReader.ReadInt32(1840), MessageBoxButtons))
+        If result = EmbeddedBlobReader.ReadInt32(1844) Then
+            AppendLog(StringTable.GetString(3341), "")
+        End If
+
+    End Sub
+
+    Private Sub HandleSaveIdClick(sender As Object, e As EventArgs) Handles SaveIdToolButton.Click
+        ' Length is tested after trimming, so spaces alone never pass, but the untrimmed text is
+        ' what gets logged. On failure focus returns to the box and nothing is logged.
+        If IdTextBox.Text.Trim.Length < EmbeddedBlobReader.ReadInt32(1848) Then
+            Dim rst As MsgBoxResult = MsgBox(StringTable.GetString(3346), EmbeddedBlobReader.ReadInt32(1852), MessageDefaults.Caption)
+            IdTextBox.Focus()
+            Exit Sub
+        End If
+        AppendLog(StringTable.GetString(3100), MessageFormatter2.Concat(StringTable.GetString(3441), IdTextBox.Text))
+    End Sub
+
+    Private Sub HandleDisconnectClick(sender As Object, e As EventArgs) Handles DisconnectToolButton.Click
+        IsLogging = EmbeddedBlobReader.ReadInt32(1856) <> 0
+        AppendLog(StringTable.GetString(3100), StringTable.GetString(2830))
+    End Sub
+
+    Private Sub HandleSetCountClick(sender As Object, e As EventArgs) Handles SetCountToolButton.Click
+        Dim OperatingMode As Integer
+        ' This guard must stay ahead of the implicit conversion below, which throws on non-numeric
+        ' text. Such input exits with no message.
+        If IsNumeric(NumberTextBox.Text) = False Then
+            Exit Sub
+        End If
+        ' The implicit conversion rounds to even, so "2.5" becomes 2 and "3.5" becomes 4. Numbers
+        ' outside the Integer range throw OverflowException here.
+        OperatingMode = NumberTextBox.Text
+        ' Only the upper bound is tested; zero and negative values reach the log.
+        If OperatingMode > EmbeddedBlobReader.ReadInt32(1860) Then
+            MsgBox(StringTable.GetString(3448), EmbeddedBlobReader.ReadInt32(1864), MessageDefaults.Caption)
+            Exit Sub
+        End If
+        AppendLog(StringTable.GetString(3100), MessageFormatter2.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
+    End Sub
+
+    Private Sub HandleShutdownClick(sender As Object, e As EventArgs) Handles ShutdownToolButton.Click
+        IsLogging = EmbeddedBlobReader.ReadInt32(1868) <> 0
+        AppendLog(StringTable.GetString(3100), StringTable.GetString(2899))
+    End Sub
+
+End Class
+End Namespace
