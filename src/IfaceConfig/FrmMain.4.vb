@@ -130,20 +130,20 @@ Partial Public Class FrmMain
     End If
   End Sub
 
-  Private Sub OnSendTextEntered(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendButton.Click
+  Private Sub OnSendTextEntered(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
     ' A VB String compared with Nothing equals "", so empty or whitespace-only input is ignored.
     If MaskTextBox.Text.Trim = Nothing Then Return
     WriteAsync(_serialPort, StringTable.GetString(2872) + MaskTextBox.Text.Trim + StringTable.GetString(2408))
   End Sub
 
-  Private Sub OnValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DuplexButton.Click
+  Private Sub OnValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
     If DuplexComboBox.Text.Trim = Nothing Then Return
     ' Non-numeric text is ignored without a message.
     If Not IsNumeric(DuplexComboBox.Text) Then Return
     AppendLog(StringTable.GetString(2899), DuplexComboBox.Text)
   End Sub
 
-  Private Sub ValidateInterval(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GatewayButton.Click
+  Private Sub ValidateInterval(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
     ' Continues only when HasInputError returns True.
     If Not InputValidation.HasInputError(GatewayTextBox, StringTable.GetString(2904)) Then Exit Sub
     Dim value As Integer = CInt(GatewayTextBox.Text)
@@ -156,12 +156,12 @@ Partial Public Class FrmMain
     AppendLog(StringTable.GetString(3018), value.ToString(StringTable.GetString(2859)))
   End Sub
 
-  Private Sub ValidateCommand(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CommandButton.Click
+  Private Sub ValidateCommand(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
     If Not InputValidation.HasInputError(CommandTextBox, StringTable.GetString(3023)) Then Exit Sub
     AppendLog(StringTable.GetString(3052), CommandTextBox.Text.Trim)
   End Sub
 
-  Private Sub OnLogToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LogButton.Click
+  Private Sub OnLogToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
     IsLogging = EmbeddedBlobReader.ReadInt32(1744) <> 0
     AppendLog(StringTable.GetString(3052), "")
   End Sub
@@ -180,11 +180,11 @@ Partial Public Class FrmMain
   End Sub
 
 
-  Private Sub OnClearLogClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearLogButton.Click
+  Private Sub OnClearLogClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanButton.Click
     LogRichTextBox.Clear()
   End Sub
 
-  Private Sub OnToggleLogVisibility(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideLogButton.Click
+  Private Sub OnToggleLogVisibility(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartButton.Click
     LogGroupBox.Visible = EmbeddedBlobReader.ReadInt32(1784) <> 0
   End Sub
 
@@ -203,19 +203,19 @@ Partial Public Class FrmMain
     End Select
   End Sub
 
-  Private Sub OnPresetAClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PresetAButton.Click
+  Private Sub OnPresetAClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3105))
   End Sub
 
-  Private Sub OnPresetBClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PresetBButton.Click
+  Private Sub OnPresetBClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3114))
   End Sub
 
-  Private Sub OnPresetCClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PresetCButton.Click
+  Private Sub OnPresetCClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3123))
   End Sub
 
-  Private Sub OnPresetDClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PresetDButton.Click
+  Private Sub OnPresetDClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3132))
   End Sub
 

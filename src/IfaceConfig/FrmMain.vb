@@ -129,6 +129,78 @@ Partial Public Class FrmMain
     Friend WithEvents _btnApplyInputChannels As System.Windows.Forms.Button
     Friend WithEvents _label3 As System.Windows.Forms.Label
 
+    ''' <summary>
+    ''' Creates the controls under the names that the code uses (FrmMain.2.vb); the fields above stay
+    ''' unused. Each caption follows the FrmMain.vb name of the same control.
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        _components = New System.ComponentModel.Container()
+        SuspendLayout()
+        ExitButton = Place(New Button(), Me, "Close", 530, 10, 120)
+        InterfaceComboBox = Place(New ComboBox(), Me, "", 85, 12, 100)
+        AddressComboBox = Place(New ComboBox(), Me, "", 270, 12, 100)
+        InterfaceLabel = Place(New Label(), Me, "Serial port", 10, 15, 70)
+        AddressLabel = Place(New Label(), Me, "Baud rate", 200, 15, 65)
+        ApplyButton = Place(New Button(), Me, Launcher.StringTable.GetString(2280), 385, 10, 120)
+        AddressGroupBox = Place(New GroupBox(), Me, Launcher.StringTable.GetString(1177), 10, 45, 640, 180)
+        PortTextBox = Place(New TextBox(), AddressGroupBox, "", 125, 22, 140)
+        SaveButton = Place(New Button(), AddressGroupBox, "Set filter depth", 275, 110, 165)
+        GatewayTextBox = Place(New TextBox(), AddressGroupBox, "", 125, 112, 140)
+        ResetButton = Place(New Button(), AddressGroupBox, "Set baud", 275, 80, 165)
+        MaskLabel = Place(New Label(), AddressGroupBox, "Serial number", 10, 55, 110)
+        MaskTextBox = Place(New TextBox(), AddressGroupBox, "", 125, 52, 140)
+        BrowseButton = Place(New Button(), AddressGroupBox, "Set serial", 275, 50, 165)
+        CommandTextBox = Place(New TextBox(), AddressGroupBox, "", 125, 142, 140)
+        RefreshButton = Place(New Button(), AddressGroupBox, "Set ADC read delay", 275, 140, 165)
+        StatusLabel = Place(New Label(), AddressGroupBox, "ADC read delay", 10, 145, 110)
+        SpeedLabel = Place(New Label(), AddressGroupBox, "Filter depth", 10, 115, 110)
+        DuplexLabel = Place(New Label(), AddressGroupBox, "New baud rate", 10, 85, 110)
+        DuplexComboBox = Place(New ComboBox(), AddressGroupBox, "", 125, 82, 140)
+        MtuLabel = Place(New Label(), AddressGroupBox, "Device title", 10, 25, 110)
+        ConnectButton = Place(New Button(), AddressGroupBox, "Read sampling interval", 450, 140, 175)
+        DisconnectButton = Place(New Button(), AddressGroupBox, "Read filter depth", 450, 110, 175)
+        LogGroupBox = Place(New GroupBox(), Me, "Advanced settings", 10, 230, 640, 365)
+        TestButton = Place(New Button(), LogGroupBox, "Dig outputs disable", 125, 20, 140)
+        ErrorLabel = Place(New Label(), LogGroupBox, "Digital outputs", 10, 25, 110)
+        OkButton = Place(New Button(), LogGroupBox, "Dig outputs enable", 275, 20, 165)
+        CancelButton = Place(New Button(), LogGroupBox, "Dig inputs disable", 125, 50, 140)
+        HostLabel = Place(New Label(), LogGroupBox, "Digital inputs", 10, 55, 110)
+        HelpButton = Place(New Button(), LogGroupBox, "Dig inputs enable", 275, 50, 165)
+        LogRichTextBox = Place(New RichTextBox(), LogGroupBox, "", 10, 205, 615, 150)
+        ScanButton = Place(New Button(), LogGroupBox, "Clear status", 450, 170, 175)
+        StartButton = Place(New Button(), LogGroupBox, "Hide advanced settings", 275, 170, 165)
+        StopButton = Place(New Button(), LogGroupBox, "Load defaults", 10, 170, 110)
+        DetailsButton = Place(New Button(), LogGroupBox, "Footswitch disable", 125, 80, 140)
+        VersionLabel = Place(New Label(), LogGroupBox, "Footswitch", 10, 85, 110)
+        CopyButton = Place(New Button(), LogGroupBox, "Footswitch enable", 275, 80, 165)
+        PollTimer = New Timer(_components)
+        PollTimer.Interval = 1000
+        PollTimer.Enabled = True
+        EnableButton = Place(New Button(), LogGroupBox, "Reset calibration", 125, 170, 140)
+        DisableButton = Place(New Button(), LogGroupBox, "Read MAC address", 450, 110, 175)
+        IdTextBox = Place(New TextBox(), LogGroupBox, "", 125, 112, 140)
+        AboutButton = Place(New Button(), LogGroupBox, "Apply MAC address", 275, 110, 165)
+        TitleLabel = Place(New Label(), LogGroupBox, "MAC address", 10, 115, 110)
+        RestoreButton = Place(New Button(), LogGroupBox, "Read input channels", 450, 140, 175)
+        NumberTextBox = Place(New TextBox(), LogGroupBox, "", 125, 142, 140)
+        SelectButton = Place(New Button(), LogGroupBox, "Apply input channels", 275, 140, 165)
+        HintLabel = Place(New Label(), LogGroupBox, "Input channels", 10, 145, 110)
+        AddressGroupBox.Enabled = False
+        LogGroupBox.Enabled = False
+        LogGroupBox.Visible = False
+        ClientSize = New Size(660, 600)
+        Text = Application.ProductName
+        ResumeLayout(False)
+    End Sub
+
+    Private Shared Function Place(Of T As Control)(ByVal ctl As T, ByVal parent As Control, ByVal text As String, ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, Optional ByVal height As Integer = 23) As T
+        ctl.Text = text
+        ctl.SetBounds(x, y, width, height)
+        parent.Controls.Add(ctl)
+        Return ctl
+    End Function
+
 #End Region
 
 End Class
