@@ -77,6 +77,9 @@ Public Class FrmMainTests
             Assert.Equal("AB:CD", form.IdTextBox.Text)
             receive(True, "X013=4")
             Assert.Equal("4", form.NumberTextBox.Text)
+            ' A poll-1 reply whose command is not a whole number is logged as unknown.
+            receive(True, "X01ID=5")
+            Assert.Equal("X01ID=5", form.LogRichTextBox.Lines(form.LogRichTextBox.Lines.Length - 2))
             receive(True, "X06250")
             Assert.Equal("250", form.CommandTextBox.Text)
             receive(True, "X2212")
@@ -84,6 +87,14 @@ Public Class FrmMainTests
         Finally
             form.Close()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SetCountIgnoresANumberBeyondTheIntegerRange()
+        Dim form As New FrmMain()
+        form.NumberTextBox.Text = "99999999999"
+        CallPrivate(form, "HandleSetCountClick", {Nothing, EventArgs.Empty})
+        form.Dispose()
     End Sub
 
 End Class

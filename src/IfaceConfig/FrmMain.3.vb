@@ -44,22 +44,24 @@ Partial Public Class FrmMain
             Try
 
                 ' Get data if any exists at the port
-                If _serialPort.BytesToRead > 1 Then
+                If _serialPort.BytesToRead > 0 Then
                     ' ReadExisting returns whatever has arrived, which may be part of a line or
                     ' several lines, so the text is collected in _receiveBuffer rather than
                     ' handled on its own.
                     localInputData = _serialPort.ReadExisting()
                 Else
                     localInputData = ""
-                    ' Sleep if there's no available data
-                    Thread.Sleep(500)
-                    ' Skips the mutex entirely while the port is idle.
-                    Continue Do
+                    ' Sleep if there's no available data and skip the mutex, unless a complete
+                    ' line is still waiting in _receiveBuffer.
+                    If _receiveBuffer.IndexOf(vbCr) < 0 Then
+                        Thread.Sleep(500)
+                        Continue Do
+                    End If
                 End If
 
             Catch
-                ' If an error occurs go on with the loop
-                IsConnected = True
+                ' If an error occurs go on with the loop, adding nothing to the buffer
+                localInputData = ""
 
             End Try
 
@@ -179,9 +181,9 @@ Partial Public Class FrmMain
                     aux_readstring = ExtractTrailingPart(aux_readstring, aux_targetstring)
 
                     ' Based on the returned command identifier, send the value to the GUI
-                    aux_commandident = CInt(aux_targetstring)
+                    ' Text before "=" that is not a whole number leaves 0, an unknown command.
+                    Integer.TryParse(aux_targetstring, aux_commandident)
 
-                    ' CInt needs the text before "=" to be a whole number.
                     Select Case aux_commandident
                         Case 1
                             IdTextBox.Text = aux_readstring

@@ -29,10 +29,11 @@ Partial Public Class FrmMain
           Return
         End If
 
+        Try
         With _serialPort
           .PortName = InterfaceComboBox.Text
-          ' The speed text must convert to Integer here; this conversion sits outside the Try
-          ' below.
+          ' Speed text that does not convert to Integer goes to the Catch below, as a failed Open
+          ' does.
           .BaudRate = CInt(AddressComboBox.Text)
           .Parity = CType(EmbeddedBlobReader.ReadInt32(1600), Parity)
           .StopBits = CType(EmbeddedBlobReader.ReadInt32(1604), StopBits)
@@ -42,7 +43,6 @@ Partial Public Class FrmMain
           .Handshake = CType(EmbeddedBlobReader.ReadInt32(1620), Handshake)
         End With
 
-        Try
           _serialPort.Open()
         Catch ex As Exception
           ' Inside a Catch, Err.Number and Err.Description describe the caught exception.
@@ -122,9 +122,15 @@ Partial Public Class FrmMain
     ' When the port is closed the text is dropped without notice, so AppendLog sends nothing while
     ' disconnected.
     If PortObj.IsOpen Then
-      ' Each write gets its own thread, so two quick calls have no guaranteed order on the wire,
-      ' and an exception from Write is not caught here.
-      Dim WriteThread As Thread = New Thread(Sub() port.Write(text))
+      ' Each write gets its own thread, so two quick calls have no guaranteed order on the wire.
+      ' An exception from Write goes to the error log, as one from Close does.
+      Dim WriteThread As Thread = New Thread(Sub()
+                                               Try
+                                                 port.Write(text)
+                                               Catch
+                                                 ErrorLog.WriteEntry(Err.Number & " - " & Err.Description)
+                                               End Try
+                                             End Sub)
       WriteThread.IsBackground = EmbeddedBlobReader.ReadInt32(1780) <> 0
       WriteThread.Start()
     End If
@@ -146,7 +152,12 @@ Partial Public Class FrmMain
   Private Sub ValidateInterval(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
     ' Continues only when HasInputError returns True.
     If Not InputValidation.HasInputError(GatewayTextBox, StringTable.GetString(2904)) Then Exit Sub
-    Dim value As Integer = CInt(GatewayTextBox.Text)
+    Dim value As Integer
+    Try
+      value = CInt(GatewayTextBox.Text)
+    Catch ex As OverflowException
+      Exit Sub
+    End Try
     ' Both bounds are inclusive; a value equal to either limit passes.
     If value < EmbeddedBlobReader.ReadInt32(1732) Or value > EmbeddedBlobReader.ReadInt32(1736) Then
       Dim rangeResult As MsgBoxResult = MsgBox(StringTable.GetString(2929), CType(EmbeddedBlobReader.ReadInt32(1740), MsgBoxStyle))

@@ -73,8 +73,12 @@ Partial Public Class FrmMain
             Exit Sub
         End If
         ' The implicit conversion rounds to even, so "2.5" becomes 2 and "3.5" becomes 4. Numbers
-        ' outside the Integer range throw OverflowException here.
-        OperatingMode = NumberTextBox.Text
+        ' outside the Integer range throw OverflowException and exit with no message.
+        Try
+            OperatingMode = NumberTextBox.Text
+        Catch ex As OverflowException
+            Exit Sub
+        End Try
         ' Only the upper bound is tested; zero and negative values reach the log.
         If OperatingMode > EmbeddedBlobReader.ReadInt32(1860) Then
             MsgBox(StringTable.GetString(3448), EmbeddedBlobReader.ReadInt32(1864), MessageDefaults.Caption)
