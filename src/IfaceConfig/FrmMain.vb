@@ -130,7 +130,7 @@ Partial Public Class FrmMain
     Friend WithEvents _label3 As System.Windows.Forms.Label
 
     ''' <summary>
-    ''' Creates the controls under the names that the code uses (FrmMain.2.vb); the fields above stay
+    ''' Creates the controls under the names that the code uses (FrmMain.Controls.vb); the fields above stay
     ''' unused. Each caption follows the FrmMain.vb name of the same control.
     ''' </summary>
     <System.Diagnostics.DebuggerStepThrough()> _
