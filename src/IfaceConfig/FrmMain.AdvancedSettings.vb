@@ -57,7 +57,7 @@ Partial Public Class FrmMain
             IdTextBox.Focus()
             Exit Sub
         End If
-        AppendLog(StringTable.GetString(3100), MessageFormatter2.Concat(StringTable.GetString(3441), IdTextBox.Text))
+        AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3441), IdTextBox.Text))
     End Sub
 
     Private Sub HandleDisconnectClick(sender As Object, e As EventArgs) Handles RestoreButton.Click
@@ -84,7 +84,7 @@ Partial Public Class FrmMain
             MsgBox(StringTable.GetString(3448), EmbeddedBlobReader.ReadInt32(1864), MessageDefaults.Caption)
             Exit Sub
         End If
-        AppendLog(StringTable.GetString(3100), MessageFormatter2.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
+        AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
     End Sub
 
     Private Sub HandleShutdownClick(sender As Object, e As EventArgs) Handles DisableButton.Click

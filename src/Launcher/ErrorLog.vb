@@ -44,7 +44,7 @@ Module ErrorLog
         ' When OpenLog was given append False, entries are dropped without any error. OpenLog must
         ' run first so the writer exists.
         If (AppendMode <> True) Then Exit Sub
-        LogFileWr.WriteLine(LogFormatter.Concat(Now.ToString(StringTable.GetString(3583)), StringTable.GetString(3622), Logtext))
+        LogFileWr.WriteLine(String.Concat(Now.ToString(StringTable.GetString(3583)), StringTable.GetString(3622), Logtext))
     End Sub
 End Module
 End Namespace
