@@ -90,10 +90,10 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub SetCountIgnoresANumberBeyondTheIntegerRange()
+    Public Sub ApplyInputChannelsIgnoresANumberBeyondTheIntegerRange()
         Dim form As New FrmMain()
         form.NumberTextBox.Text = "99999999999"
-        CallPrivate(form, "HandleSetCountClick", {Nothing, EventArgs.Empty})
+        CallPrivate(form, "HandleApplyInputChannelsClick", {Nothing, EventArgs.Empty})
         form.Dispose()
     End Sub
 

@@ -7,20 +7,20 @@ Partial Public Class FrmMain
 
     Delegate Sub SetTextCallback(ByVal [text] As String)
 
-    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles DisconnectButton.Click
+    Private Sub HandleReadFilterDepthClick(sender As Object, e As EventArgs) Handles DisconnectButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1832) <> 0
         AppendLog(StringTable.GetString(3018), "")
     End Sub
 
-    Private Sub HandleResetClick(sender As Object, e As EventArgs) Handles StopButton.Click
+    Private Sub HandleLoadDefaultsClick(sender As Object, e As EventArgs) Handles StopButton.Click
         AppendLog(StringTable.GetString(3141), "")
     End Sub
 
-    Private Sub HandleSetSerialClick(sender As Object, e As EventArgs) Handles DetailsButton.Click
+    Private Sub HandleFootswitchDisableClick(sender As Object, e As EventArgs) Handles DetailsButton.Click
         AppendLog(StringTable.GetString(3100), StringTable.GetString(3146))
     End Sub
 
-    Private Sub HandleSetOpModeClick(sender As Object, e As EventArgs) Handles CopyButton.Click
+    Private Sub HandleFootswitchEnableClick(sender As Object, e As EventArgs) Handles CopyButton.Click
         AppendLog(StringTable.GetString(3100), StringTable.GetString(3155))
     End Sub
 
@@ -39,7 +39,7 @@ Partial Public Class FrmMain
         End If
     End Sub
 
-    Private Sub HandleExitConfirm(sender As Object, e As EventArgs) Handles EnableButton.Click
+    Private Sub HandleResetCalibrationClick(sender As Object, e As EventArgs) Handles EnableButton.Click
         ' The button set is a stored integer cast to MessageBoxButtons, and the result is compared
         ' against another stored integer. Only that result writes the log line.
         Dim result As DialogResult = MessageBox.Show(StringTable.GetString(3193), StringTable.GetString(3314), CType(EmbeddedBlobReader.ReadInt32(1840), MessageBoxButtons))
@@ -49,7 +49,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub HandleSaveIdClick(sender As Object, e As EventArgs) Handles AboutButton.Click
+    Private Sub HandleApplyMacAddressClick(sender As Object, e As EventArgs) Handles AboutButton.Click
         ' Length is tested after trimming, so spaces alone never pass, but the untrimmed text is
         ' what gets logged. On failure focus returns to the box and nothing is logged.
         If IdTextBox.Text.Trim.Length < EmbeddedBlobReader.ReadInt32(1848) Then
@@ -60,12 +60,12 @@ Partial Public Class FrmMain
         AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3441), IdTextBox.Text))
     End Sub
 
-    Private Sub HandleDisconnectClick(sender As Object, e As EventArgs) Handles RestoreButton.Click
+    Private Sub HandleReadInputChannelsClick(sender As Object, e As EventArgs) Handles RestoreButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1856) <> 0
         AppendLog(StringTable.GetString(3100), StringTable.GetString(2830))
     End Sub
 
-    Private Sub HandleSetCountClick(sender As Object, e As EventArgs) Handles SelectButton.Click
+    Private Sub HandleApplyInputChannelsClick(sender As Object, e As EventArgs) Handles SelectButton.Click
         Dim OperatingMode As Integer
         ' This guard must stay ahead of the implicit conversion below, which throws on non-numeric
         ' text. Such input exits with no message.
@@ -87,7 +87,7 @@ Partial Public Class FrmMain
         AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
     End Sub
 
-    Private Sub HandleShutdownClick(sender As Object, e As EventArgs) Handles DisableButton.Click
+    Private Sub HandleReadMacAddressClick(sender As Object, e As EventArgs) Handles DisableButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1868) <> 0
         AppendLog(StringTable.GetString(3100), StringTable.GetString(2899))
     End Sub

@@ -136,20 +136,20 @@ Partial Public Class FrmMain
     End If
   End Sub
 
-  Private Sub OnSendTextEntered(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
+  Private Sub OnSetSerialClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
     ' A VB String compared with Nothing equals "", so empty or whitespace-only input is ignored.
     If MaskTextBox.Text.Trim = Nothing Then Return
     WriteAsync(_serialPort, StringTable.GetString(2872) + MaskTextBox.Text.Trim + StringTable.GetString(2408))
   End Sub
 
-  Private Sub OnValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
+  Private Sub OnSetBaudClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
     If DuplexComboBox.Text.Trim = Nothing Then Return
     ' Non-numeric text is ignored without a message.
     If Not IsNumeric(DuplexComboBox.Text) Then Return
     AppendLog(StringTable.GetString(2899), DuplexComboBox.Text)
   End Sub
 
-  Private Sub ValidateInterval(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+  Private Sub OnSetFilterDepthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
     ' Continues only when HasInputError returns True.
     If Not InputValidation.HasInputError(GatewayTextBox, StringTable.GetString(2904)) Then Exit Sub
     Dim value As Integer
@@ -167,12 +167,12 @@ Partial Public Class FrmMain
     AppendLog(StringTable.GetString(3018), value.ToString(StringTable.GetString(2859)))
   End Sub
 
-  Private Sub ValidateCommand(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
+  Private Sub OnSetAdcReadDelayClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
     If Not InputValidation.HasInputError(CommandTextBox, StringTable.GetString(3023)) Then Exit Sub
     AppendLog(StringTable.GetString(3052), CommandTextBox.Text.Trim)
   End Sub
 
-  Private Sub OnLogToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
+  Private Sub OnReadSamplingIntervalClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
     IsLogging = EmbeddedBlobReader.ReadInt32(1744) <> 0
     AppendLog(StringTable.GetString(3052), "")
   End Sub
@@ -195,7 +195,7 @@ Partial Public Class FrmMain
     LogRichTextBox.Clear()
   End Sub
 
-  Private Sub OnToggleLogVisibility(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartButton.Click
+  Private Sub OnHideAdvancedSettingsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartButton.Click
     LogGroupBox.Visible = EmbeddedBlobReader.ReadInt32(1784) <> 0
   End Sub
 
@@ -214,19 +214,19 @@ Partial Public Class FrmMain
     End Select
   End Sub
 
-  Private Sub OnPresetAClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestButton.Click
+  Private Sub OnDigOutputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3105))
   End Sub
 
-  Private Sub OnPresetBClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
+  Private Sub OnDigOutputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3114))
   End Sub
 
-  Private Sub OnPresetCClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+  Private Sub OnDigInputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3123))
   End Sub
 
-  Private Sub OnPresetDClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
+  Private Sub OnDigInputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
     AppendLog(StringTable.GetString(3100), StringTable.GetString(3132))
   End Sub
 

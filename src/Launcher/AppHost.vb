@@ -22,13 +22,13 @@ Namespace Launcher
             Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
         End Sub
 
-        Public Sub OnStartup(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
+        Public Sub HandleStartup(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
             ' Startup runs before OnCreateMainForm, so VerboseMode is already set when FrmMain is
             ' built.
             InputValidation.VerboseMode = StartupConfigurator.GetFlag(StringTable.GetString(1), StringTable.GetString(24))
         End Sub
 
-        Public Sub OnUnhandledException(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
+        Public Sub HandleUnhandledException(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             ' Raised only when no debugger is attached; the application still exits after this
             ' message unless e.ExitApplication is set to False.
             Dim result As MsgBoxResult = MsgBox(String.Format(StringTable.GetString(41), e.Exception.Message), CType(EmbeddedBlobReader.ReadInt32(0), MsgBoxStyle), MessageDefaults.Title)
