@@ -9,19 +9,19 @@ Partial Public Class FrmMain
 
     Private Sub HandleReadFilterDepthClick(sender As Object, e As EventArgs) Handles DisconnectButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1832) <> 0
-        AppendLog(StringTable.GetString(3018), "")
+        WriteCommand(StringTable.GetString(3018), "")
     End Sub
 
     Private Sub HandleLoadDefaultsClick(sender As Object, e As EventArgs) Handles StopButton.Click
-        AppendLog(StringTable.GetString(3141), "")
+        WriteCommand(StringTable.GetString(3141), "")
     End Sub
 
     Private Sub HandleFootswitchDisableClick(sender As Object, e As EventArgs) Handles DetailsButton.Click
-        AppendLog(StringTable.GetString(3100), StringTable.GetString(3146))
+        WriteCommand(StringTable.GetString(3100), StringTable.GetString(3146))
     End Sub
 
     Private Sub HandleFootswitchEnableClick(sender As Object, e As EventArgs) Handles CopyButton.Click
-        AppendLog(StringTable.GetString(3100), StringTable.GetString(3155))
+        WriteCommand(StringTable.GetString(3100), StringTable.GetString(3155))
     End Sub
 
     ''' <summary>
@@ -31,7 +31,7 @@ Partial Public Class FrmMain
     ''' </summary>
     Private Sub HandlePollRequest(sender As Object, e As EventArgs) Handles PollTimer.Tick
         If Not IsTimestamped Then
-            AppendLog(StringTable.GetString(2830), "")
+            WriteCommand(StringTable.GetString(2830), "")
         ElseIf Not IsAutoSaved Then
             WriteAsync(_serialPort, StringTable.GetString(3164))
         Else
@@ -44,7 +44,7 @@ Partial Public Class FrmMain
         ' against another stored integer. Only that result writes the log line.
         Dim result As DialogResult = MessageBox.Show(StringTable.GetString(3193), StringTable.GetString(3314), CType(EmbeddedBlobReader.ReadInt32(1840), MessageBoxButtons))
         If result = EmbeddedBlobReader.ReadInt32(1844) Then
-            AppendLog(StringTable.GetString(3341), "")
+            WriteCommand(StringTable.GetString(3341), "")
         End If
 
     End Sub
@@ -57,12 +57,12 @@ Partial Public Class FrmMain
             IdTextBox.Focus()
             Exit Sub
         End If
-        AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3441), IdTextBox.Text))
+        WriteCommand(StringTable.GetString(3100), String.Concat(StringTable.GetString(3441), IdTextBox.Text))
     End Sub
 
     Private Sub HandleReadInputChannelsClick(sender As Object, e As EventArgs) Handles RestoreButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1856) <> 0
-        AppendLog(StringTable.GetString(3100), StringTable.GetString(2830))
+        WriteCommand(StringTable.GetString(3100), StringTable.GetString(2830))
     End Sub
 
     Private Sub HandleApplyInputChannelsClick(sender As Object, e As EventArgs) Handles SelectButton.Click
@@ -84,12 +84,12 @@ Partial Public Class FrmMain
             MsgBox(StringTable.GetString(3448), EmbeddedBlobReader.ReadInt32(1864), MessageDefaults.Caption)
             Exit Sub
         End If
-        AppendLog(StringTable.GetString(3100), String.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
+        WriteCommand(StringTable.GetString(3100), String.Concat(StringTable.GetString(3551), OperatingMode.ToString(StringTable.GetString(2859))))
     End Sub
 
     Private Sub HandleReadMacAddressClick(sender As Object, e As EventArgs) Handles DisableButton.Click
         IsLogging = EmbeddedBlobReader.ReadInt32(1868) <> 0
-        AppendLog(StringTable.GetString(3100), StringTable.GetString(2899))
+        WriteCommand(StringTable.GetString(3100), StringTable.GetString(2899))
     End Sub
 
 End Class

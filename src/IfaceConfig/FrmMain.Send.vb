@@ -59,7 +59,7 @@ Partial Public Class FrmMain
       WorkerThread.Start()
 
       IsLogging = EmbeddedBlobReader.ReadInt32(1636) <> 0
-      AppendLog(StringTable.GetString(2830), "")
+      WriteCommand(StringTable.GetString(2830), "")
 
       IsTimestamped = EmbeddedBlobReader.ReadInt32(1640) <> 0
       IsAutoSaved = EmbeddedBlobReader.ReadInt32(1644) <> 0
@@ -119,7 +119,7 @@ Partial Public Class FrmMain
     ' the thread captures these locals instead.
     Dim port As SerialPort = PortObj
     Dim text As String = Data2Write
-    ' When the port is closed the text is dropped without notice, so AppendLog sends nothing while
+    ' When the port is closed the text is dropped without notice, so WriteCommand sends nothing while
     ' disconnected.
     If PortObj.IsOpen Then
       ' Each write gets its own thread, so two quick calls have no guaranteed order on the wire.
@@ -146,7 +146,7 @@ Partial Public Class FrmMain
     If DuplexComboBox.Text.Trim = Nothing Then Return
     ' Non-numeric text is ignored without a message.
     If Not IsNumeric(DuplexComboBox.Text) Then Return
-    AppendLog(StringTable.GetString(2899), DuplexComboBox.Text)
+    WriteCommand(StringTable.GetString(2899), DuplexComboBox.Text)
   End Sub
 
   Private Sub OnSetFilterDepthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
@@ -164,29 +164,28 @@ Partial Public Class FrmMain
       Dim res = GatewayTextBox.Focus()
       Exit Sub
     End If
-    AppendLog(StringTable.GetString(3018), value.ToString(StringTable.GetString(2859)))
+    WriteCommand(StringTable.GetString(3018), value.ToString(StringTable.GetString(2859)))
   End Sub
 
   Private Sub OnSetAdcReadDelayClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
     If Not InputValidation.HasInputError(CommandTextBox, StringTable.GetString(3023)) Then Exit Sub
-    AppendLog(StringTable.GetString(3052), CommandTextBox.Text.Trim)
+    WriteCommand(StringTable.GetString(3052), CommandTextBox.Text.Trim)
   End Sub
 
   Private Sub OnReadSamplingIntervalClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
     IsLogging = EmbeddedBlobReader.ReadInt32(1744) <> 0
-    AppendLog(StringTable.GetString(3052), "")
+    WriteCommand(StringTable.GetString(3052), "")
   End Sub
 
 #End Region
 
-  Private Sub AppendLog(ByVal command As String, Optional ByVal value As String = "")
+  Private Sub WriteCommand(ByVal command As String, Optional ByVal value As String = "")
     Dim text As String = StringTable.GetString(3057)
     If value = "" Then
       text = text + command + StringTable.GetString(3066)
     Else
       text = text + command + StringTable.GetString(2458) + value + StringTable.GetString(3066)
     End If
-    ' Log entries go out on the serial port; nothing here writes to LogRichTextBox.
     WriteAsync(_serialPort, text)
   End Sub
 
@@ -215,19 +214,19 @@ Partial Public Class FrmMain
   End Sub
 
   Private Sub OnDigOutputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestButton.Click
-    AppendLog(StringTable.GetString(3100), StringTable.GetString(3105))
+    WriteCommand(StringTable.GetString(3100), StringTable.GetString(3105))
   End Sub
 
   Private Sub OnDigOutputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
-    AppendLog(StringTable.GetString(3100), StringTable.GetString(3114))
+    WriteCommand(StringTable.GetString(3100), StringTable.GetString(3114))
   End Sub
 
   Private Sub OnDigInputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
-    AppendLog(StringTable.GetString(3100), StringTable.GetString(3123))
+    WriteCommand(StringTable.GetString(3100), StringTable.GetString(3123))
   End Sub
 
   Private Sub OnDigInputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
-    AppendLog(StringTable.GetString(3100), StringTable.GetString(3132))
+    WriteCommand(StringTable.GetString(3100), StringTable.GetString(3132))
   End Sub
 
 #End Region
