@@ -53,7 +53,7 @@ Partial Public Class FrmMain
         ' Length is tested after trimming, so spaces alone never pass, but the untrimmed text is
         ' what gets logged. On failure focus returns to the box and nothing is logged.
         If IdTextBox.Text.Trim.Length < EmbeddedBlobReader.ReadInt32(1848) Then
-            Dim rst As MsgBoxResult = MsgBox(StringTable.GetString(3346), EmbeddedBlobReader.ReadInt32(1852), MessageDefaults.Caption)
+            MsgBox(StringTable.GetString(3346), EmbeddedBlobReader.ReadInt32(1852), MessageDefaults.Caption)
             IdTextBox.Focus()
             Exit Sub
         End If

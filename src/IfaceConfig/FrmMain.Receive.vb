@@ -66,7 +66,7 @@ Partial Public Class FrmMain
             End Try
 
             ' Access to _receiveBuffer (needed to process the received data stream incrementally)
-            Dim result = _instanceMutex.WaitOne()
+            _instanceMutex.WaitOne()
 
             ' Concatenate the buffer contents with the data just read from the port
             _receiveBuffer = _receiveBuffer + localInputData
@@ -124,7 +124,7 @@ Partial Public Class FrmMain
                         Me.Invoke(deleg_1, New Object() {buffer})
                     Else
                         Dim deleg_2 As New SetTextCallback(AddressOf AppendLog)
-                        Dim result_2 = Me.Invoke(deleg_2, New Object() {buffer})
+                        Me.Invoke(deleg_2, New Object() {buffer})
                     End If
 
                 End If
@@ -369,21 +369,20 @@ Partial Public Class FrmMain
         Dim _onePort As String
         _availablePorts = SerialPort.GetPortNames()
         For Each _onePort In _availablePorts
-            Dim ind = InterfaceComboBox.Items.Add(_onePort)
+            InterfaceComboBox.Items.Add(_onePort)
         Next
 
-        Dim i As Integer
 
         ' Baudrate combobox
         With AddressComboBox
-            i = .Items.Add(StringTable.GetString(829))
+            .Items.Add(StringTable.GetString(829))
             .Items.Add("4800")
-            i = .Items.Add("9600")
-            i = .Items.Add("19200")
-            i = .Items.Add("38400")
-            i = .Items.Add("57600")
-            i = .Items.Add("115200")
-            i = .Items.Add(StringTable.GetString(907))
+            .Items.Add("9600")
+            .Items.Add("19200")
+            .Items.Add("38400")
+            .Items.Add("57600")
+            .Items.Add("115200")
+            .Items.Add(StringTable.GetString(907))
             ' Entry 829 is the default text for both combo boxes and the fallback when no baud
             ' rate was saved.
             .Text = StringTable.GetString(829)

@@ -14,7 +14,7 @@ Partial Public Class FrmMain
 
       If InterfaceComboBox.Text = "" Then Return
       If InterfaceComboBox.Text = StringTable.GetString(2464) Then
-        Dim noInterfaceResult As MsgBoxResult = MsgBox(StringTable.GetString(2562), CType(EmbeddedBlobReader.ReadInt32(1568), MsgBoxStyle))
+        MsgBox(StringTable.GetString(2562), CType(EmbeddedBlobReader.ReadInt32(1568), MsgBoxStyle))
         Return
       End If
 
@@ -46,7 +46,7 @@ Partial Public Class FrmMain
           _serialPort.Open()
         Catch ex As Exception
           ' Inside a Catch, Err.Number and Err.Description describe the caught exception.
-          Dim openResult As MsgBoxResult = MsgBox(StringTable.GetString(2764) + CStr(Err.Number) + StringTable.GetString(2823) + Err.Description, CType(EmbeddedBlobReader.ReadInt32(1624), MsgBoxStyle))
+          MsgBox(StringTable.GetString(2764) + CStr(Err.Number) + StringTable.GetString(2823) + Err.Description, CType(EmbeddedBlobReader.ReadInt32(1624), MsgBoxStyle))
           Return
         End Try
       End If
@@ -160,8 +160,8 @@ Partial Public Class FrmMain
     End Try
     ' Both bounds are inclusive; a value equal to either limit passes.
     If value < EmbeddedBlobReader.ReadInt32(1732) Or value > EmbeddedBlobReader.ReadInt32(1736) Then
-      Dim rangeResult As MsgBoxResult = MsgBox(StringTable.GetString(2929), CType(EmbeddedBlobReader.ReadInt32(1740), MsgBoxStyle))
-      Dim res = GatewayTextBox.Focus()
+      MsgBox(StringTable.GetString(2929), CType(EmbeddedBlobReader.ReadInt32(1740), MsgBoxStyle))
+      GatewayTextBox.Focus()
       Exit Sub
     End If
     WriteCommand(StringTable.GetString(3018), value.ToString(StringTable.GetString(2859)))

@@ -31,7 +31,7 @@ Namespace Launcher
         Public Sub HandleUnhandledException(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             ' Raised only when no debugger is attached; the application still exits after this
             ' message unless e.ExitApplication is set to False.
-            Dim result As MsgBoxResult = MsgBox(String.Format(StringTable.GetString(41), e.Exception.Message), CType(EmbeddedBlobReader.ReadInt32(0), MsgBoxStyle), MessageDefaults.Title)
+            MsgBox(String.Format(StringTable.GetString(41), e.Exception.Message), CType(EmbeddedBlobReader.ReadInt32(0), MsgBoxStyle), MessageDefaults.Title)
         End Sub
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _

@@ -13,12 +13,12 @@ Module InputValidation
     ''' </summary>
     Public Function HasInputError(ByRef box As TextBox, ByVal fieldName As String) As Boolean
         If box.Text.Trim() = Nothing Then
-            Dim rst As MsgBoxResult = MsgBox(String.Concat(StringTable.GetString(3625), fieldName), EmbeddedBlobReader.ReadInt32(1916), MessageDefaults.Caption)
+            MsgBox(String.Concat(StringTable.GetString(3625), fieldName), EmbeddedBlobReader.ReadInt32(1916), MessageDefaults.Caption)
             box.Focus()
             Return EmbeddedBlobReader.ReadInt32(1920) <> 0
         End If
         If Not IsNumeric(box.Text) Then
-            Dim retMsg As MsgBoxResult = MsgBox(String.Concat(StringTable.GetString(3686), fieldName, StringTable.GetString(3723)), EmbeddedBlobReader.ReadInt32(1924), MessageDefaults.Caption)
+            MsgBox(String.Concat(StringTable.GetString(3686), fieldName, StringTable.GetString(3723)), EmbeddedBlobReader.ReadInt32(1924), MessageDefaults.Caption)
             box.Focus()
             Return EmbeddedBlobReader.ReadInt32(1928) <> 0
         End If
