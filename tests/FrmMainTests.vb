@@ -7,8 +7,8 @@ Public Class FrmMainTests
         Return GetType(FrmMain).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, args)
     End Function
 
-    Private Shared Function IsLoggingField() As FieldInfo
-        Return GetType(FrmMain).GetField("IsLogging", BindingFlags.NonPublic Or BindingFlags.Instance)
+    Private Shared Function IsAwaitingReplyField() As FieldInfo
+        Return GetType(FrmMain).GetField("IsAwaitingReply", BindingFlags.NonPublic Or BindingFlags.Instance)
     End Function
 
     ' As the program builds its main form; Show raises Load.
@@ -55,9 +55,9 @@ Public Class FrmMainTests
         Dim form = LoadedForm()
         Try
             Dim receive = Sub(logging As Boolean, line As String)
-                              IsLoggingField().SetValue(form, logging)
+                              IsAwaitingReplyField().SetValue(form, logging)
                               CallPrivate(form, "ProcessMessage", {line})
-                              Assert.False(CBool(IsLoggingField().GetValue(form)))
+                              Assert.False(CBool(IsAwaitingReplyField().GetValue(form)))
                           End Sub
 
             receive(False, "  X00ID=1.2" & vbCr)

@@ -8,7 +8,7 @@ Partial Public Class FrmMain
     Delegate Sub SetTextCallback(ByVal [text] As String)
 
     Private Sub HandleReadFilterDepthClick(sender As Object, e As EventArgs) Handles DisconnectButton.Click
-        IsLogging = EmbeddedBlobReader.ReadInt32(1832) <> 0
+        IsAwaitingReply = EmbeddedBlobReader.ReadInt32(1832) <> 0
         WriteCommand(StringTable.GetString(3018), "")
     End Sub
 
@@ -61,7 +61,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub HandleReadInputChannelsClick(sender As Object, e As EventArgs) Handles RestoreButton.Click
-        IsLogging = EmbeddedBlobReader.ReadInt32(1856) <> 0
+        IsAwaitingReply = EmbeddedBlobReader.ReadInt32(1856) <> 0
         WriteCommand(StringTable.GetString(3100), StringTable.GetString(2830))
     End Sub
 
@@ -88,7 +88,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub HandleReadMacAddressClick(sender As Object, e As EventArgs) Handles DisableButton.Click
-        IsLogging = EmbeddedBlobReader.ReadInt32(1868) <> 0
+        IsAwaitingReply = EmbeddedBlobReader.ReadInt32(1868) <> 0
         WriteCommand(StringTable.GetString(3100), StringTable.GetString(2899))
     End Sub
 

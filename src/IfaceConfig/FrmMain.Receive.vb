@@ -159,8 +159,8 @@ Partial Public Class FrmMain
         ' just in case there is any garbage at both ends of the input data
         read_textline = read_textline.Trim
 
-        ' Only one line is parsed each time IsLogging is set, because it is cleared at the end.
-        If IsLogging Then
+        ' Only one line is parsed each time IsAwaitingReply is set, because it is cleared at the end.
+        If IsAwaitingReply Then
 
             ' Get the poll number
             pollcharnum = read_textline.Substring(1, 2)
@@ -219,7 +219,7 @@ Partial Public Class FrmMain
             End Select
 
             ' Cleared after any parsed line, whatever its poll number.
-            IsLogging = False
+            IsAwaitingReply = False
 
         Else
             ' If we have a sync problem, send everything to the log box and wait until a clean read is done

@@ -58,7 +58,7 @@ Partial Public Class FrmMain
       WorkerThread.IsBackground = EmbeddedBlobReader.ReadInt32(1632) <> 0
       WorkerThread.Start()
 
-      IsLogging = EmbeddedBlobReader.ReadInt32(1636) <> 0
+      IsAwaitingReply = EmbeddedBlobReader.ReadInt32(1636) <> 0
       WriteCommand(StringTable.GetString(2830), "")
 
       IsTimestamped = EmbeddedBlobReader.ReadInt32(1640) <> 0
@@ -173,7 +173,7 @@ Partial Public Class FrmMain
   End Sub
 
   Private Sub OnReadSamplingIntervalClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConnectButton.Click
-    IsLogging = EmbeddedBlobReader.ReadInt32(1744) <> 0
+    IsAwaitingReply = EmbeddedBlobReader.ReadInt32(1744) <> 0
     WriteCommand(StringTable.GetString(3052), "")
   End Sub
 

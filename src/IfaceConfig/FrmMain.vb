@@ -27,7 +27,7 @@ Partial Public Class FrmMain
 
     Private _commandBuffer As String = ""
 
-    Private IsLogging As Boolean = Launcher.EmbeddedBlobReader.ReadInt32(1880) <> 0
+    Private IsAwaitingReply As Boolean = Launcher.EmbeddedBlobReader.ReadInt32(1880) <> 0
     ''' <summary>
     ''' With no initializer, these two flags start as False.
     ''' </summary>
