@@ -150,8 +150,7 @@ Partial Public Class FrmMain
   End Sub
 
   Private Sub OnSetFilterDepthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
-    ' Continues only when HasInputError returns True.
-    If Not InputValidation.HasInputError(GatewayTextBox, StringTable.GetString(2904)) Then Exit Sub
+    If Not InputValidation.IsValidNumber(GatewayTextBox, StringTable.GetString(2904)) Then Exit Sub
     Dim value As Integer
     Try
       value = CInt(GatewayTextBox.Text)
@@ -168,7 +167,7 @@ Partial Public Class FrmMain
   End Sub
 
   Private Sub OnSetAdcReadDelayClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
-    If Not InputValidation.HasInputError(CommandTextBox, StringTable.GetString(3023)) Then Exit Sub
+    If Not InputValidation.IsValidNumber(CommandTextBox, StringTable.GetString(3023)) Then Exit Sub
     WriteCommand(StringTable.GetString(3052), CommandTextBox.Text.Trim)
   End Sub
 

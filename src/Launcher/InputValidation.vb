@@ -11,7 +11,7 @@ Module InputValidation
     ''' message. Comparing to Nothing treats Nothing as an empty string. On either failure focus
     ''' moves to the box.
     ''' </summary>
-    Public Function HasInputError(ByRef box As TextBox, ByVal fieldName As String) As Boolean
+    Public Function IsValidNumber(ByRef box As TextBox, ByVal fieldName As String) As Boolean
         If box.Text.Trim() = Nothing Then
             MsgBox(String.Concat(StringTable.GetString(3625), fieldName), EmbeddedBlobReader.ReadInt32(1916), MessageDefaults.Caption)
             box.Focus()
