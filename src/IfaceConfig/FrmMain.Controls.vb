@@ -33,9 +33,9 @@ Partial Class FrmMain
     Friend WithEvents TestButton As System.Windows.Forms.Button
     Friend WithEvents ErrorLabel As System.Windows.Forms.Label
     Friend WithEvents OkButton As System.Windows.Forms.Button
-    Friend WithEvents CancelButton As System.Windows.Forms.Button
+    Friend WithEvents DigInputsDisableButton As System.Windows.Forms.Button
     Friend WithEvents HostLabel As System.Windows.Forms.Label
-    Friend WithEvents HelpButton As System.Windows.Forms.Button
+    Friend WithEvents DigInputsEnableButton As System.Windows.Forms.Button
     Friend WithEvents LogRichTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents ScanButton As System.Windows.Forms.Button
     Friend WithEvents StartButton As System.Windows.Forms.Button

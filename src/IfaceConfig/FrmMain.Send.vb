@@ -220,11 +220,11 @@ Partial Public Class FrmMain
     WriteCommand(StringTable.GetString(3100), StringTable.GetString(3114))
   End Sub
 
-  Private Sub OnDigInputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+  Private Sub OnDigInputsDisableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DigInputsDisableButton.Click
     WriteCommand(StringTable.GetString(3100), StringTable.GetString(3123))
   End Sub
 
-  Private Sub OnDigInputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpButton.Click
+  Private Sub OnDigInputsEnableClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DigInputsEnableButton.Click
     WriteCommand(StringTable.GetString(3100), StringTable.GetString(3132))
   End Sub
 
