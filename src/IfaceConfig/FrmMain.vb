@@ -46,7 +46,7 @@ Partial Public Class FrmMain
     Private _serialPort As New System.IO.Ports.SerialPort()    'The interface serial port
 
     Private WorkerThread As System.Threading.Thread                             ' Declare IFACE TRX Thread
-    Private InputBuffer As String = ""                                            ' String for preserving Bytes Received at end of a non-complete line
+    Private InputBuffer As String = ""                                            ' Keys typed into PortTextBox since the last terminator key
 
     Private _valueA, _valueB, _valueC As Short ' Packet Parsing Variables
 
