@@ -3,7 +3,7 @@ Imports System.IO
 Namespace Launcher
 Module ErrorLog
 
-    Private EnDebug As Boolean
+    Private KeepExistingFile As Boolean
     Private AppendMode As Boolean
     Private Const LogFileName As String = ".\ErrLog.txt"
 
@@ -14,14 +14,13 @@ Module ErrorLog
     ''' OpenOrCreate keeps the old file but writes from its first byte, overwriting old content
     ''' without appending. Create empties the file.
     ''' </summary>
-    Public Sub OpenLog(ByVal readonlyfile As Boolean, ByVal append As Boolean)
+    Public Sub OpenLog(ByVal keepOldFile As Boolean, ByVal append As Boolean)
 
-        EnDebug = readonlyfile
+        KeepExistingFile = keepOldFile
         AppendMode = append
 
-        If (EnDebug) Then
+        If (KeepExistingFile) Then
             ErrLogFs = New FileStream(LogFileName, FileMode.OpenOrCreate, FileAccess.ReadWrite)
-            EnDebug = True
         Else
             ErrLogFs = New FileStream(LogFileName, FileMode.Create, FileAccess.ReadWrite)
         End If
