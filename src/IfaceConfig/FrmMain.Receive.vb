@@ -372,7 +372,6 @@ Partial Public Class FrmMain
             InterfaceComboBox.Items.Add(_onePort)
         Next
 
-
         ' Baudrate combobox
         With AddressComboBox
             .Items.Add(StringTable.GetString(829))

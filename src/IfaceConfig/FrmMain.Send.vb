@@ -30,18 +30,18 @@ Partial Public Class FrmMain
         End If
 
         Try
-        With _serialPort
-          .PortName = InterfaceComboBox.Text
-          ' Speed text that does not convert to Integer goes to the Catch below, as a failed Open
-          ' does.
-          .BaudRate = CInt(AddressComboBox.Text)
-          .Parity = CType(EmbeddedBlobReader.ReadInt32(1600), Parity)
-          .StopBits = CType(EmbeddedBlobReader.ReadInt32(1604), StopBits)
-          .DataBits = EmbeddedBlobReader.ReadInt32(1608)
-          .ReadBufferSize = EmbeddedBlobReader.ReadInt32(1612)
-          .ReceivedBytesThreshold = EmbeddedBlobReader.ReadInt32(1616)
-          .Handshake = CType(EmbeddedBlobReader.ReadInt32(1620), Handshake)
-        End With
+          With _serialPort
+            .PortName = InterfaceComboBox.Text
+            ' Speed text that does not convert to Integer goes to the Catch below, as a failed Open
+            ' does.
+            .BaudRate = CInt(AddressComboBox.Text)
+            .Parity = CType(EmbeddedBlobReader.ReadInt32(1600), Parity)
+            .StopBits = CType(EmbeddedBlobReader.ReadInt32(1604), StopBits)
+            .DataBits = EmbeddedBlobReader.ReadInt32(1608)
+            .ReadBufferSize = EmbeddedBlobReader.ReadInt32(1612)
+            .ReceivedBytesThreshold = EmbeddedBlobReader.ReadInt32(1616)
+            .Handshake = CType(EmbeddedBlobReader.ReadInt32(1620), Handshake)
+          End With
 
           _serialPort.Open()
         Catch ex As Exception
